@@ -1,10 +1,7 @@
 using DotNetNuke;
 using System;
 using System.Data;
-using DotNetNuke.Framework;
-using DotNetNuke.Entities.Modules.Actions;
 using System.Web.UI.WebControls;
-using DotNetNuke.Common.Utilities;
 
 namespace Welnovel.DNN.Modules.DMX.CatShortlist
 {

@@ -1,7 +1,4 @@
-using DotNetNuke.Common.Utilities;
 using DotNetNuke.Entities.Users;
-using DotNetNuke.Framework;
-using DotNetNuke.Entities.Modules.Actions;
 
 namespace Welnovel.DNN.Modules.DMX.CatShortlist.Controls
 {
