@@ -85,7 +85,7 @@ Namespace Welnovel.DNN.Modules.DMX.CatShortlist
                 ' skips SaveSettings, so no setting is stored.
                 catShortlistSettings.PageSize = Integer.Parse(txtPageSize.Text)
                 catShortlistSettings.Sort = txtSort.Text
-                catShortlistSettings.ShowRemarks = CBool(chkShowRemarks.Checked.ToString)
+                catShortlistSettings.ShowRemarks = chkShowRemarks.Checked
                 catShortlistSettings.ControlToLoad = ddControlToLoad.SelectedValue
                 catShortlistSettings.ServeBootstrap = chkServeBootstrap.Checked
 
@@ -93,7 +93,7 @@ Namespace Welnovel.DNN.Modules.DMX.CatShortlist
                 catShortlistSettings.SaveSettings(ModuleConfiguration)
 
             Catch exc As Exception
-                ''Module failed to load
+                'Module failed to load
                 Exceptions.ProcessModuleLoadException(Me, exc)
             End Try
         End Sub
