@@ -7,7 +7,6 @@ namespace Welnovel.DNN.Modules.DMX.CatShortlist
 {
 
 	using Welnovel.DNN.Modules.DMX.CatShortlist.Controls;
-	using Microsoft.VisualBasic;
 	///<summary>
 	///	The CatShortlist class for the CatShortlist Module
 	///</summary>
@@ -63,7 +62,7 @@ namespace Welnovel.DNN.Modules.DMX.CatShortlist
 			{
 				// Gives a CSS display value, "block" or "none", that the markup uses to show or
 				// hide remarks.
-				ShowRemarks = Convert.ToString(Microsoft.VisualBasic.Interaction.IIf(AddonSettings.ShowRemarks, "block", "none"));
+				ShowRemarks = AddonSettings.ShowRemarks ? "block" : "none";
 
 				if (!this.IsPostBack)
 				{
