@@ -33,9 +33,6 @@ namespace Welnovel.DNN.Modules.DMX.CatShortlist
 		{
 		}
 		
-		private object designerPlaceholderDeclaration;
-		
-        [System.Runtime.CompilerServices.AccessedThroughProperty("dgFiles")]
         private System.Web.UI.WebControls.DataGrid _dgFiles;
 		
         protected virtual System.Web.UI.WebControls.DataGrid dgFiles
@@ -44,7 +41,6 @@ namespace Welnovel.DNN.Modules.DMX.CatShortlist
             {
                 return _dgFiles;
             }
-            [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
                 _dgFiles = value;
@@ -132,9 +128,9 @@ namespace Welnovel.DNN.Modules.DMX.CatShortlist
 				// then falls back to sorting by Title.
 				dv.Sort = AddonSettings.Sort;
 			}
-			catch (Exception ex)
+			catch (Exception)
 			{
-				//either the column doesn't exist, or an wrong item has been entered
+				//either the column doesn't exist, or a wrong item has been entered
 				dv.Sort = "Title";
 			}
 			
